@@ -1,4 +1,4 @@
-<%@ Page Title="" MasterPageFile="~/CRM/CRMHome.master" Language="VB" AutoEventWireup="false" CodeFile="CRMTickets.aspx.vb" Inherits="CRM_CRMTickets" %>
+<%@ Page Title="" MasterPageFile="~/CRM/CRMHome.master" Language="VB" AutoEventWireup="false" CodeBehind="CRMTickets.aspx.vb" Inherits="CRM_CRMTickets" %>
 
 <asp:Content ID="Content1" ContentPlaceHolderID="head" runat="Server">
     <script src="../Script/jquery.inputmask.bundle.js"></script>
@@ -181,6 +181,12 @@
                 <div id="divSearch">
                       <div id="AppSearch" runat="server" style="width:70%;top: 11em;">
                   
+                        <div>
+                            <table>
+                                <tr>
+                                    <td class="tktTdSub">From
+                                    </td>
+                                    <td>
                         <input type="text" name="txtFrom" placeholder="From Date" style="font-size: 12px; text-align: left; width: 95px; color: black; height:15px;" readonly="" maxlength="10" id="txtFrom" runat="server" />
                                     </td>
                                     <td class="tktTdSub">To

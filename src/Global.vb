@@ -1,0 +1,8 @@
+Namespace ASP
+
+    ''' <summary>The application class that the designer file's ApplicationInstance names.</summary>
+    Public Class global_asax
+        Inherits System.Web.HttpApplication
+    End Class
+
+End Namespace
