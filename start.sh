@@ -28,8 +28,8 @@ PGPASSWORD=crm psql -q -h 127.0.0.1 -U crm -d crm -v ON_ERROR_STOP=1 -f db/schem
 dotnet build src/App.vbproj -nologo -v q
 
 # fastcgi-mono-server4 compiles the .aspx and .master files with the vbnc bridge of src/stubs.
-export MONO_IOMAP=all
-if ! pgrep -f fastcgi-mono-server4 >/dev/null; then
+if ! pgrep -f "fastcgi-mono-server4.*:$root/src" >/dev/null; then
+    pkill -f fastcgi-mono-server4 && sleep 2 || true
     PATH="$root/src/stubs:$PATH" nohup fastcgi-mono-server4 /applications=/:"$root/src" /socket=tcp:127.0.0.1:9000 \
         >/tmp/crm-fastcgi.log 2>&1 &
 fi
@@ -48,7 +48,7 @@ CONF
 if pgrep -x nginx >/dev/null; then nginx -s reload; else nginx; fi
 
 for i in $(seq 120); do
-    curl -s -o /dev/null http://127.0.0.1:8080/stubs/SignIn.aspx && break
+    curl -sf -o /dev/null http://127.0.0.1:8080/stubs/SignIn.aspx && break
     sleep 2
 done
 echo "Sign in at http://127.0.0.1:8080/stubs/SignIn.aspx"

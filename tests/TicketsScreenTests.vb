@@ -55,7 +55,7 @@ Public Class TicketsScreenTests
         admin.PostBack("BTNSearchtkt", "", "hdnTktMenu", "All", "txtFrom", "31/02/2026")
         Assert.Contains("ShowError('Warning','Invalid From date');", admin.Html)
         Assert.Empty(admin.Tickets())
-        admin.PostBack("BTNSearchtkt", "", "hdnTktMenu", "All", "txtFrom", Today.AddDays(1).ToString("dd/MM/yyyy"), "txtToDate", Today.ToString("dd/MM/yyyy"))
+        admin.PostBack("BTNSearchtkt", "", "hdnTktMenu", "All", "txtFrom", Today.AddDays(1).ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture), "txtToDate", Today.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture))
         Assert.Contains("ShowError('Warning','From Date cannot be greater than To Date');", admin.Html)
         Assert.Empty(admin.Tickets())
     End Sub
