@@ -43,7 +43,7 @@ Partial Class CRM_CRMTickets
             Dim objCrmBll As New CrmBLL
             Dim dtStatus As DataTable
             dtStatus = objCrmBll.GetCrmStatus
-            If IsNothing(dtStatus) = False And dtStatus.Rows.Count > 0 Then
+            If IsNothing(dtStatus) = False AndAlso dtStatus.Rows.Count > 0 Then
                 ddlStatus.DataSource = dtStatus
                 ddlStatus.DataTextField = "TSC_STATUS"
                 ddlStatus.DataValueField = "TSC_ID"
@@ -100,7 +100,7 @@ Partial Class CRM_CRMTickets
         days = DateDiff("d", date1, date2)
 
 
-        If seconds > 60 Then
+        If seconds >= 60 Then
             posttime = Convert.ToString(minutes) & " minutes ago"
         ElseIf seconds < 60 Then
             If seconds < 0 Then
@@ -206,7 +206,7 @@ Partial Class CRM_CRMTickets
                 MainContainer.InnerHtml = ""
                 Exit Sub
             End If
-            If IsNothing(dt) = False And dt.Rows.Count > 0 Then
+            If IsNothing(dt) = False AndAlso dt.Rows.Count > 0 Then
                 sb.AppendLine("<div style='width:99%;margin-top: -3%;    height: 486px;'>")
 
                 sb.AppendLine("<table  style='width: 99%; margin-left: 13px; margin-bottom: 2px; background-color: #8C4650; margin-top: 9px; color: white;'>")
@@ -434,6 +434,7 @@ Partial Class CRM_CRMTickets
         Catch ex As Exception
             Dim logGenFun As New GenFunction
             logGenFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & System.Web.HttpContext.Current.Request.RawUrl, ex, "", "")
+            _genFun.RunScript(Me, "ShowError('Error','Unable to load the tickets');", False)
         End Try
     End Sub
 
