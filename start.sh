@@ -17,9 +17,9 @@ if [ -n "$missing" ]; then
 fi
 
 # The database: role and database crm, then the schema and the sample data afresh.
-# A lock file left by a server that no longer runs would stop the start.
+# A lock file left by a server that no longer runs (gone, or a zombie with no command line) would stop the start.
 lock=/var/run/postgresql/.s.PGSQL.5432.lock
-[ -e $lock ] && ! ps -p "$(head -1 $lock)" -o comm= | grep -qx postgres && rm -f $lock
+[ -e $lock ] && ! grep -qs postgres "/proc/$(head -1 $lock)/cmdline" && rm -f $lock
 service postgresql start
 until su postgres -c "psql -qc 'SELECT 1'" >/dev/null 2>&1; do sleep 1; done
 su postgres -c "psql -tAc \"SELECT 1 FROM pg_roles WHERE rolname = 'crm'\"" | grep -q 1 ||
